@@ -50,6 +50,14 @@ Public Class FrmEditorTests
     End Function
 
     <Fact>
+    Public Sub ApplicationStartsWithFrmEditor()
+        Dim app = QuickCommandsUpdate.My.MyProject.Application
+        Dim flags = BindingFlags.Instance Or BindingFlags.NonPublic
+        app.GetType().GetMethod("OnCreateMainForm", flags).Invoke(app, Nothing)
+        Assert.IsType(Of frmEditor)(app.GetType().GetProperty("MainForm", flags).GetValue(app))
+    End Sub
+
+    <Fact>
     Public Sub DoubleClickOnPrivateFunctionShowsConfiguration()
         SetUp("7.3.1", Nothing, True)
         Using form = Opened()
