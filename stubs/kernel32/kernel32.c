@@ -9,6 +9,7 @@
 #include <string.h>
 #include <strings.h>
 #include <ctype.h>
+#include <sys/stat.h>
 
 typedef struct {
     char **lines;
@@ -121,7 +122,10 @@ int WritePrivateProfileStringA(const char *section, const char *key, const char 
     FILE *f;
     char *line;
     int start, end, at, i, ok;
+    struct stat st;
     if (!section || !key || !value) return 0;
+    /* As on Windows, a read-only file is not written, whoever the user is. */
+    if (stat(path, &st) == 0 && !(st.st_mode & S_IWUSR)) return 0;
     load(path, &ini);
     line = malloc(strlen(key) + strlen(value) + 2);
     sprintf(line, "%s=%s", key, value);
