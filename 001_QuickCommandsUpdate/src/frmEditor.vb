@@ -154,12 +154,12 @@ Public Class frmEditor
             WriteINI(txtOriginateConnectionName.Text, "ForceDownload", "1", inifile)
 
         Catch ex As Exception
-            ' WriteINI reports a Win32 failure by returning 0, not by throwing, so only exceptions
-            ' reach this message.
+            ' WriteINI throws when a write fails, so the form stays open with the typed values.
             MsgBox("Update failed!")
+            Return
         End Try
 
-        ' The application closes whether or not the update succeeded.
+        ' The application closes once the update succeeded.
         Application.Exit()
 
     End Sub
@@ -190,12 +190,13 @@ Public Class frmEditor
     End Function
 
     ''' <summary>
-    ''' The third argument is the value stored under AppName in Section. A zero return means the
-    ''' write failed.
+    ''' The third argument is the value stored under AppName in Section. A failed write (the API
+    ''' returns zero) throws a Win32Exception.
     ''' </summary>
     Function WriteINI(ByVal Section As String, ByVal AppName As String, ByVal lpDefault As String, ByVal FileName As String) As Long
         Dim Retval As Long
         Retval = WritePrivateProfileString(Section, AppName, lpDefault, FileName)
+        If Retval = 0 Then Throw New ComponentModel.Win32Exception()
         Return Retval
     End Function
 #End Region

@@ -101,6 +101,30 @@ Public Class FrmEditorTests
     End Sub
 
     <Fact>
+    Public Sub OkOnAReadOnlyIniFileSaysSoAndKeepsTheFormOpen()
+        SetUp("7.3.1", Nothing, True)
+        File.SetAttributes(IniFile, FileAttributes.ReadOnly)
+        Dim before = File.ReadAllText(IniFile)
+        Dim messages = 0
+        Using form = Opened(), closer As New Timer() With {.Interval = 100}
+            AddHandler closer.Tick, Sub()
+                                        For Each message In Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot form).ToList()
+                                            messages += 1
+                                            message.Close()
+                                        Next
+                                    End Sub
+            closer.Start()
+            form.txtClientIdentifier.Text = "R9"
+            form.btnOK.PerformClick()
+
+            Assert.Equal(1, messages)
+            Assert.True(form.Visible)
+            Assert.Equal("R9", form.txtClientIdentifier.Text)
+        End Using
+        Assert.Equal(before, File.ReadAllText(IniFile))
+    End Sub
+
+    <Fact>
     Public Sub OkWritesBothSectionsWithTheTypedAndFixedValues()
         SetUp("7.3.1", Nothing, True)
         Using form = Opened()
@@ -109,6 +133,8 @@ Public Class FrmEditorTests
             form.txtPrimaryIPC.Text = "ipc-x"
             form.txtSecondaryIPC.Text = "ipc-y"
             form.btnOK.PerformClick()
+            ' OK's Application.Exit leaves a quit message that would end the next test's message box.
+            Application.DoEvents()
 
             For Each section In {"DefaultConnection", "Remote"}
                 Assert.Equal("R9", form.GetINI(section, "Client Identifier", "", IniFile))
