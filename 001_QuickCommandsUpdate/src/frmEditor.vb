@@ -56,7 +56,7 @@ Public Class frmEditor
         End Try
 
         If My.Computer.FileSystem.FileExists("c:\fp\swdir\viewpoint.exe") Then
-            VPVer = GetProductVersionInfo("c:\fp\swdir\viewpoint.exe").ToString()
+            VPVer = GetProductVersionInfo("c:\fp\swdir\viewpoint.exe")?.ToString()
             lblViewpointVersion.Text = lblViewpointVersion.Text + " " + VPVer
         Else
             lblViewpointVersion.Text = "Viewpoint Version  : Not installed"
@@ -170,8 +170,13 @@ Public Class frmEditor
         Me.ClientSize = New System.Drawing.Size(390, 641)
     End Sub
 
+    ''' <summary>
+    ''' Nothing when the file has no product version or it is not a version number.
+    ''' </summary>
     Private Function GetProductVersionInfo(filename As String) As Version
-        Return Version.Parse(FileVersionInfo.GetVersionInfo(filename).ProductVersion)
+        Dim ver As Version = Nothing
+        Version.TryParse(FileVersionInfo.GetVersionInfo(filename).ProductVersion, ver)
+        Return ver
     End Function
 
 #Region "INI Files"

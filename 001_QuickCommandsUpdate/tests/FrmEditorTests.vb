@@ -101,6 +101,16 @@ Public Class FrmEditorTests
     End Sub
 
     <Fact>
+    Public Sub LoadShowsNoViewpointVersionWhenTheExeHasNone()
+        SetUp("7.3.1", Nothing, False)
+        File.WriteAllText(ExeFile, "no version resource")
+        Using form = Opened()
+            Assert.Equal("C7", form.txtClientIdentifier.Text)
+            Assert.Equal("Viewpoint Version  : ", form.lblViewpointVersion.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OkOnAReadOnlyIniFileSaysSoAndKeepsTheFormOpen()
         SetUp("7.3.1", Nothing, True)
         File.SetAttributes(IniFile, FileAttributes.ReadOnly)
