@@ -183,24 +183,23 @@ Public Class frmEditor
     ''' <summary>
     ''' The third argument is returned when the key or section is missing.
     ''' </summary>
-    Function GetINI(ByVal Section As String, ByVal AppName As String, ByVal lpDefault As String, ByVal FileName As String) As String
+    Function GetINI(ByVal Section As String, ByVal KeyName As String, ByVal lpDefault As String, ByVal FileName As String) As String
         Dim ret As String
         ' ret starts as Nothing, and LSet pads it to 256 spaces so the API has a buffer to fill.
         ' Longer values are truncated to 255 characters.
         ret = LSet(ret, 256)
-        GetPrivateProfileString(Section, AppName, lpDefault, ret, Len(ret), FileName)
+        GetPrivateProfileString(Section, KeyName, lpDefault, ret, Len(ret), FileName)
         ' The API null-terminates what it copies, so everything from the first vbNullChar on is
         ' padding.
         Return Strings.Left(ret, InStr(ret, vbNullChar) - 1)
     End Function
 
     ''' <summary>
-    ''' The third argument is the value stored under AppName in Section. A failed write (the API
-    ''' returns zero) throws a Win32Exception.
+    ''' A failed write (the API returns zero) throws a Win32Exception.
     ''' </summary>
-    Function WriteINI(ByVal Section As String, ByVal AppName As String, ByVal lpDefault As String, ByVal FileName As String) As Long
+    Function WriteINI(ByVal Section As String, ByVal KeyName As String, ByVal lpString As String, ByVal FileName As String) As Long
         Dim Retval As Long
-        Retval = WritePrivateProfileString(Section, AppName, lpDefault, FileName)
+        Retval = WritePrivateProfileString(Section, KeyName, lpString, FileName)
         If Retval = 0 Then Throw New ComponentModel.Win32Exception()
         Return Retval
     End Function
