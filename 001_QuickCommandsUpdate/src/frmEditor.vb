@@ -6,7 +6,7 @@ Imports Microsoft.Win32
 ''' </summary>
 Public Class frmEditor
 
-#Region " Registry Access API's "
+#Region " Windows API's "
 
     Private Const LOCALE_SYSTEM_DEFAULT As Int32 = &H800
     ''' <summary>
